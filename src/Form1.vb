@@ -13,10 +13,8 @@ Public Class Form1
 
     Public Shared Function LoadDriver(ByVal strKeyPath As String) As Integer
         Try
-            Dim ip As New IntPtr
-            ip = ActivateDevice(strKeyPath, 0)
             ' The device handle as an integer; 0 if ActivateDevice failed or threw.
-            Return ip.ToInt32
+            Return ActivateDevice(strKeyPath, 0).ToInt32
         Catch ex As Exception
         End Try
         Return 0
