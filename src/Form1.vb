@@ -8,7 +8,7 @@ Public Class Form1
     End Function
 
     <DllImport("coredll.dll", EntryPoint:="ActivateDevice", SetLastError:=True)> _
-    Private Shared Function ActivateDevice(ByVal lpszDevKey As [String], ByVal dwClientInfo As Integer) As IntPtr
+    Private Shared Function ActivateDevice(ByVal lpszDevKey As String, ByVal dwClientInfo As Integer) As IntPtr
     End Function
 
     Public Shared Function LoadDriver(ByVal strKeyPath As String) As Integer
@@ -26,7 +26,7 @@ Public Class Form1
         Dim registry_Drivers As RegistryKey
         Dim registry_temp As RegistryKey
         Dim strSubKeyList() As String
-        Dim strkeys As [String]
+        Dim strkeys As String
         Dim hndValue As Int32
         Dim ip As New IntPtr
 
@@ -41,7 +41,7 @@ Public Class Form1
             ' Walks Drivers\Active from the last subkey to the first and stops after the first
             ' entry whose "Key" value contains strKeyPath, so only one device is deactivated.
             registry_temp = registry_HKLM.OpenSubKey("Drivers\Active\" + strSubKeyList(i - 1))
-            strkeys = CType(registry_temp.GetValue("Key"), [String])
+            strkeys = CType(registry_temp.GetValue("Key"), String)
             If Not strkeys Is Nothing Then
                 ' Substring match: "OHCI" matches any key path containing it.
                 If strkeys.IndexOf(strKeyPath) <> -1 Then
